@@ -1,0 +1,49 @@
+Public Class Form1
+    Private Num As Integer
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim Lines() As String = IO.File.ReadAllLines(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "accounts.csv"))
+        ReDim Inf(Lines.Length - 1)
+        For i As Integer = 0 To Lines.Length - 1
+            Dim f() As String = Split(Lines(i), ",")
+            Inf(i).SiteName = f(0)
+            Inf(i).Url = f(1)
+            Inf(i).UserName = f(2)
+            Inf(i).PassWord = f(3)
+            Inf(i).ObjUserName = f(4)
+            Inf(i).ObjPassWord = f(5)
+            Inf(i).FormNumber = CInt(f(6))
+            Inf(i).ObjSend = f(7)
+            Inf(i).LoginType = CInt(f(8))
+            ListBox1.Items.Add(New WebPage(f(0) & " " & f(2), f(1)))
+        Next
+    End Sub
+
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
+        LoginCheckFlag = CheckBox1.Checked
+    End Sub
+
+    Private Sub ListBox1_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
+        If ListBox1.SelectedIndex < 0 Then Return
+        Num = ListBox1.SelectedIndex
+        Flag = True
+        InfoseekFlag = 1
+        WebBrowser1.Navigate(CType(ListBox1.SelectedItem, WebPage).Url)
+    End Sub
+
+    ''' <summary>
+    ''' While a login is to be done, each page is handed to the account's login function; 0 means
+    ''' filled and submitted, -1 waits for the next page.
+    ''' </summary>
+    Private Sub WebBrowser1_DocumentCompleted(ByVal sender As System.Object, ByVal e As WebBrowserDocumentCompletedEventArgs) Handles WebBrowser1.DocumentCompleted
+        If Not Flag Then Return
+        Dim Result As Integer
+        Select Case Inf(Num).LoginType
+            Case 1 : Result = Logintype1(WebBrowser1, Num)
+            Case 2 : Result = LoginType2(WebBrowser1, Num)
+            Case 3 : Result = LoginType3(WebBrowser1, Num)
+            Case 4 : Result = LoginType4(WebBrowser1, Num)
+        End Select
+        If Result = 0 Then Flag = False
+    End Sub
+End Class
