@@ -1,22 +1,11 @@
 Module Account
-    ''' <summary>
-    ''' True while a login is still to be done.
-    ''' </summary>
+    ' True while a login is still to be done.
     Public Flag As Boolean
     Public Inf() As Info
 
-    ''' <summary>
-    ''' One web-mail account, as a line of accounts.csv holds it.
-    ''' </summary>
+    ' One web-mail account, a line of accounts.csv.
     Public Structure Info
-        Public SiteName As String
-        Public Url As String
-        Public UserName As String
-        Public PassWord As String
-        Public ObjUserName As String
-        Public ObjPassWord As String
-        Public FormNumber As Integer
-        Public ObjSend As String
-        Public LoginType As Integer
+        Public SiteName, Url, UserName, PassWord, ObjUserName, ObjPassWord, ObjSend As String
+        Public FormNumber, LoginType As Integer
     End Structure
 End Module

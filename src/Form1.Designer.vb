@@ -2,21 +2,7 @@
 Partial Class Form1
     Inherits System.Windows.Forms.Form
 
-    'Form overrides dispose to clean up the component list.
-    <System.Diagnostics.DebuggerNonUserCode()> _
-    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        Try
-            If disposing AndAlso components IsNot Nothing Then
-                components.Dispose()
-            End If
-        Finally
-            MyBase.Dispose(disposing)
-        End Try
-    End Sub
-
     'Required by the Windows Form Designer
-    Private components As System.ComponentModel.IContainer
-
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.ListBox1 = New System.Windows.Forms.ListBox()
@@ -28,22 +14,18 @@ Partial Class Form1
         '
         Me.ListBox1.Dock = System.Windows.Forms.DockStyle.Left
         Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.Size = New System.Drawing.Size(200, 446)
-        Me.ListBox1.TabIndex = 1
+        Me.ListBox1.Width = 200
         '
         'CheckBox1
         '
         Me.CheckBox1.Dock = System.Windows.Forms.DockStyle.Top
         Me.CheckBox1.Name = "CheckBox1"
-        Me.CheckBox1.Size = New System.Drawing.Size(784, 24)
-        Me.CheckBox1.TabIndex = 0
         Me.CheckBox1.Text = "Log out a logged-in account first"
         '
         'WebBrowser1
         '
         Me.WebBrowser1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.WebBrowser1.Name = "WebBrowser1"
-        Me.WebBrowser1.TabIndex = 2
         '
         'Form1
         '

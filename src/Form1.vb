@@ -6,15 +6,10 @@ Public Class Form1
         ReDim Inf(Lines.Length - 1)
         For i As Integer = 0 To Lines.Length - 1
             Dim f() As String = Split(Lines(i), ",")
-            Inf(i).SiteName = f(0)
-            Inf(i).Url = f(1)
-            Inf(i).UserName = f(2)
-            Inf(i).PassWord = f(3)
-            Inf(i).ObjUserName = f(4)
-            Inf(i).ObjPassWord = f(5)
-            Inf(i).FormNumber = CInt(f(6))
-            Inf(i).ObjSend = f(7)
-            Inf(i).LoginType = CInt(f(8))
+            With Inf(i)
+                .SiteName = f(0) : .Url = f(1) : .UserName = f(2) : .PassWord = f(3) : .ObjUserName = f(4)
+                .ObjPassWord = f(5) : .FormNumber = CInt(f(6)) : .ObjSend = f(7) : .LoginType = CInt(f(8))
+            End With
             ListBox1.Items.Add(New WebPage(f(0) & " " & f(2), f(1)))
         Next
     End Sub
@@ -32,8 +27,7 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' While a login is to be done, each page is handed to the account's login function; 0 means
-    ''' filled and submitted, -1 waits for the next page.
+    ''' Hands each page to the account's login function until one returns 0 (submitted).
     ''' </summary>
     Private Sub WebBrowser1_DocumentCompleted(ByVal sender As System.Object, ByVal e As WebBrowserDocumentCompletedEventArgs) Handles WebBrowser1.DocumentCompleted
         If Not Flag Then Return
