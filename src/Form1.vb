@@ -33,7 +33,7 @@ Public Class Form1
         If Not Flag Then Return
         Dim Result As Integer
         Select Case Inf(Num).LoginType
-            Case 1 : Result = Logintype1(WebBrowser1, Num)
+            Case 1 : Result = LoginType1(WebBrowser1, Num)
             Case 2 : Result = LoginType2(WebBrowser1, Num)
             Case 3 : Result = LoginType3(WebBrowser1, Num)
             Case 4 : Result = LoginType4(WebBrowser1, Num)
