@@ -9,8 +9,8 @@ Public Class Form1
             With Inf(i)
                 .SiteName = f(0) : .Url = f(1) : .UserName = f(2) : .PassWord = f(3) : .ObjUserName = f(4)
                 .ObjPassWord = f(5) : .FormNumber = CInt(f(6)) : .ObjSend = f(7) : .LoginType = CInt(f(8))
+                ListBox1.Items.Add(New WebPage(.SiteName & " " & .UserName, .Url))
             End With
-            ListBox1.Items.Add(New WebPage(f(0) & " " & f(2), f(1)))
         Next
     End Sub
 
